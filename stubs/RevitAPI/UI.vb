@@ -109,8 +109,9 @@ Namespace Autodesk.Revit.UI.Selection
         ''' Replaces the selection and prints it.
         ''' </summary>
         Public Sub SetElementIds(elementIds As ICollection(Of ElementId))
+            Dim text = "selected " & String.Join(", ", elementIds.Select(Function(i) i.IntegerValue))
             ids = elementIds.ToList
-            Console.WriteLine("selected " & String.Join(", ", ids.Select(Function(i) i.IntegerValue)))
+            Console.WriteLine(text)
         End Sub
     End Class
 

@@ -40,12 +40,13 @@ Namespace SpreadsheetGear.Windows.Forms
         Private book As IWorkbook
         Private locks As Integer
         Private drawing As Boolean
+        Private shownSheet As IWorksheet
 
         Public Sub New()
             book = ActiveWorkbookSet.Workbooks.Add()
             Controls.Add(grid)
             Controls.Add(tabs)
-            AddHandler grid.SelectionChanged, AddressOf GridSelectionChanged
+            AddHandler grid.CellStateChanged, AddressOf GridSelectionChanged
             AddHandler grid.CellValueChanged, AddressOf GridCellValueChanged
             AddHandler grid.Click, Sub() OnClick(EventArgs.Empty)
             AddHandler tabs.SelectedIndexChanged, AddressOf TabChosen
@@ -89,15 +90,13 @@ Namespace SpreadsheetGear.Windows.Forms
         End Property
 
         ''' <summary>
-        ''' Shows the active sheet's used cells with room around them, and a tab per sheet.
+        ''' Shows the active sheet's used cells with room around them, and a tab per sheet. The
+        ''' selection stays while the same sheet is shown.
         ''' </summary>
         Private Sub Redraw()
             drawing = True
-            Dim shown = tabs.SelectedTab?.Text
-            Dim selected = grid.SelectedCells.Cast(Of DataGridViewCell).Select(Function(c) New Point(c.ColumnIndex, c.RowIndex)).ToList
             tabs.TabPages.Clear()
-            grid.Rows.Clear()
-            Dim sheet = ActiveWorksheet
+            Dim sheet = CType(ActiveWorksheet, Worksheet)
             If sheet IsNot Nothing Then
                 For Each s In ActiveWorkbook.Worksheets
                     tabs.TabPages.Add(s.Name)
@@ -109,39 +108,33 @@ Namespace SpreadsheetGear.Windows.Forms
                 grid.RowHeadersVisible = sheet.WindowInfo.DisplayHeadings
                 grid.ColumnHeadersVisible = sheet.WindowInfo.DisplayHeadings
                 grid.GridColor = If(sheet.WindowInfo.DisplayGridlines, Color.LightGray, Color.White)
-                For c = 0 To grid.ColumnCount - 1
-                    grid.Columns(c).HeaderText = Workbook.ColumnName(c)
-                    grid.Columns(c).SortMode = DataGridViewColumnSortMode.NotSortable
-                Next
                 For r = 0 To grid.RowCount - 1
                     grid.Rows(r).HeaderCell.Value = (r + 1).ToString
+                    Dim rowFont As Font = Nothing
+                    grid.Rows(r).DefaultCellStyle.Font = If(sheet.RowFonts.TryGetValue(r, rowFont),
+                        New Drawing.Font(grid.Font.FontFamily, CSng(rowFont.Size), If(rowFont.Bold, FontStyle.Bold, FontStyle.Regular)), Nothing)
                     For c = 0 To grid.ColumnCount - 1
                         grid(c, r).Value = sheet.Cells(r, c).Value
                     Next
                 Next
-                For Each rowFont In CType(sheet, Worksheet).RowFonts.Where(Function(f) f.Key < grid.RowCount)
-                    grid.Rows(rowFont.Key).DefaultCellStyle.Font = New Drawing.Font(grid.Font.FontFamily, CSng(rowFont.Value.Size),
-                        If(rowFont.Value.Bold, FontStyle.Bold, FontStyle.Regular))
-                Next
-                For Each c In CType(sheet, Worksheet).FittedColumns.Where(Function(i) i < grid.ColumnCount)
-                    grid.Columns(c).Width = Enumerable.Range(0, grid.RowCount).Max(
-                        Function(r) TextRenderer.MeasureText(CStr(grid(c, r).Value), grid(c, r).InheritedStyle.Font).Width + 12)
-                Next
-            End If
-            grid.ClearSelection()
-            If sheet IsNot Nothing AndAlso sheet.Name = shown Then
-                For Each p In selected.Where(Function(c) c.X < grid.ColumnCount AndAlso c.Y < grid.RowCount)
-                    grid(p.X, p.Y).Selected = True
+                For c = 0 To grid.ColumnCount - 1
+                    Dim column = c
+                    grid.Columns(c).HeaderText = Workbook.ColumnName(c)
+                    grid.Columns(c).SortMode = DataGridViewColumnSortMode.NotSortable
+                    grid.Columns(c).Width = If(sheet.FittedColumns.Contains(c), Enumerable.Range(0, grid.RowCount).Max(
+                        Function(r) TextRenderer.MeasureText(CStr(grid(column, r).Value), grid(column, r).InheritedStyle.Font).Width + 12), 100)
                 Next
             End If
+            If sheet IsNot shownSheet Then grid.ClearSelection()
+            shownSheet = sheet
             drawing = False
         End Sub
 
         ''' <summary>
         ''' Raises RangeSelectionChanged with the rectangle around the selected cells.
         ''' </summary>
-        Private Sub GridSelectionChanged(sender As Object, e As EventArgs)
-            If drawing OrElse grid.SelectedCells.Count = 0 Then Return
+        Private Sub GridSelectionChanged(sender As Object, e As DataGridViewCellStateChangedEventArgs)
+            If drawing OrElse e.StateChanged <> DataGridViewElementStates.Selected OrElse grid.SelectedCells.Count = 0 Then Return
             Dim selected = grid.SelectedCells.Cast(Of DataGridViewCell)()
             Dim top = selected.Min(Function(c) c.RowIndex), left = selected.Min(Function(c) c.ColumnIndex)
             Dim area As New Range(ActiveWorksheet, top, left,
