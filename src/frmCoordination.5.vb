@@ -91,6 +91,7 @@ Partial Public Class frmCoordination
             Dim x As New MsgBoxResult
             x = MsgBox("Are you sure that you want to perform this operation? This will cause the generation of possible new IDs.", vbYesNo)
             If x = vbNo Then
+                Me.Visible = True
                 Exit Sub
             End If
             ' Errors outside the per-element Try are swallowed here, and the commit below still
@@ -139,6 +140,7 @@ Partial Public Class frmCoordination
             Dim x As New MsgBoxResult
             x = MsgBox("Are you sure that you want to perform this operation? This will cause the generation of possible new IDs.", vbYesNo)
             If x = vbNo Then
+                Me.Visible = True
                 Exit Sub
             End If
             Try
@@ -182,6 +184,7 @@ Partial Public Class frmCoordination
             Dim x As New MsgBoxResult
             x = MsgBox("Are you sure that you want to perform this operation? This will cause the generation of possible new IDs.", vbYesNo)
             If x = vbNo Then
+                Me.Visible = True
                 Exit Sub
             End If
             Try

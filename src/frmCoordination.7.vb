@@ -151,6 +151,8 @@ Partial Public Class frmCoordination
             For i As Integer = 1 To MyBook.Worksheets(k).UsedRange.RowCount - 1 Step 1
 
                 'Get Id
+                elementid = -1
+                elementstring = Nothing
                 Try
                     ' Column 0 holds the model ID and column 7 the compare ID. The toggle button
                     ' chooses which one is used.

@@ -1,0 +1,46 @@
+' The Status Update window, opened as its command opens it, on the changes the add-in recorded.
+Public Class StatusUpdateTests
+    Inherits Harness
+
+    <Fact>
+    Public Sub StatusUpdateListsTheElementsModifiedSinceStartUp()
+        OpenModel("100 Managed Coordination ID=t|100", "200 Coordination Status=Rejected")
+        Modify(100, "Unconnected Height", "3500")
+        Modify(200, "Thickness", "300")
+
+        Dim frm = Run(New ZALMETIXStatUpdate)
+
+        Dim list = Cells(frm, "Modifications")
+        Assert.Equal({"ID", "Status", "Managed ID"}, {list(0, 0).Value, list(0, 1).Value, list(0, 2).Value})
+        Assert.Equal({"100", Nothing, "t|100"}, {list(1, 0).Value, list(1, 1).Value, list(1, 2).Value})
+        Assert.Equal({"200", "Rejected"}, {list(2, 0).Value, list(2, 1).Value})
+        Assert.Null(list(3, 0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub PendingIgnoreApplyClearAndDynamicLinkWorkOnTheListedElements()
+        OpenModel("100 Managed Coordination ID=t|100", "101 Managed Coordination ID=t|101")
+        Modify(100, "Unconnected Height", "3500")
+        Modify(101, "Unconnected Height", "3500")
+        Dim frm = Run(New ZALMETIXStatUpdate)
+
+        Click(frm, "Dynamic Link")
+        SelectRows(frm, "Modifications", 1, 2)
+        Assert.Equal({100, 101}, Selected())
+        SelectRows(frm, "Modifications", 1, 1)
+        Click(frm, "Pending")
+        SelectRows(frm, "Modifications", 2, 2)
+        Click(frm, "Ignore")
+        Click(frm, "Apply")
+
+        Assert.Equal("Pending", Param(100, "Coordination Status"))
+        Assert.Equal("Ignore", Param(101, "Coordination Status"))
+        Assert.Matches("^\d+/\d+/\d+ - \d+:\d+:\d+ - \(\d+\)\|100$", Param(100, "Managed Coordination ID"))
+        Assert.Empty(RecordsOffice.strIDs)
+        Modify(200, "Thickness", "300")
+        Assert.Equal({"200"}, RecordsOffice.strIDs)
+        Click(frm, "Clear")
+        Assert.Empty(RecordsOffice.strIDs)
+    End Sub
+
+End Class
