@@ -65,6 +65,7 @@ Namespace System.Windows.Forms
 
         Public Sub New()
             Tabs = New RibbonCollection(Of RibbonTab)(Sub(t) TabPages.Add(t.Page))
+            Dock = DockStyle.Top
         End Sub
     End Class
 
@@ -173,7 +174,7 @@ Namespace System.Windows.Forms
         Inherits RibbonItem
         Private ReadOnly box As New CheckBox With {.Appearance = Appearance.Button, .AutoCheck = False,
             .TextImageRelation = TextImageRelation.ImageAboveText, .TextAlign = ContentAlignment.BottomCenter,
-            .ImageAlign = ContentAlignment.TopCenter, .Size = New Size(64, 62), .FlatStyle = FlatStyle.Flat}
+            .ImageAlign = ContentAlignment.TopCenter, .Size = New Size(48, 62), .Margin = New Padding(1), .FlatStyle = FlatStyle.Flat}
         Public ReadOnly Property DropDownItems As New RibbonCollection(Of RibbonItem)(Nothing)
         Public Property CheckOnClick As Boolean
         Public Property SmallImage As Image
@@ -196,7 +197,7 @@ Namespace System.Windows.Forms
             End Get
             Set(value As String)
                 box.Text = value
-                box.Width = Math.Max(64, TextRenderer.MeasureText(value, box.Font).Width + 12)
+                box.Width = Math.Max(48, Math.Min(64, TextRenderer.MeasureText(value, box.Font).Width + 8))
             End Set
         End Property
 
