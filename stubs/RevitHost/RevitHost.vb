@@ -5,7 +5,6 @@
 ' matches, pumps the window messages until the last form closes, shuts the applications down,
 ' prints every element with its parameters and saves the model back to its file.
 Imports System.Reflection
-Imports System.Xml.Linq
 
 Module RevitHost
 

@@ -1,8 +1,6 @@
 ' Stand-in for the SpreadsheetGear WinForms controls: WorkbookView shows the active sheet of a
 ' workbook set as an editable grid with a tab per sheet; FormulaBar is a plain control.
-Imports System.Drawing
 Imports System.Threading
-Imports System.Windows.Forms
 
 Namespace SpreadsheetGear.Windows.Forms
 
