@@ -217,6 +217,7 @@ Public Class frmChanges
             Dim id As Integer
             Dim stat As String
 
+            stat = Nothing
             Try
                 id = Convert.ToInt32(cells(i, 0).Value.ToString)
                 If cells(i, 1).Value Is Nothing Then

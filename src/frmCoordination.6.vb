@@ -664,8 +664,8 @@ Partial Public Class frmCoordination
 
                             ' Snapped to Tolerance before comparing, as in Walls; unparsable text
                             ' throws here.
-                            c = InfoSheet1.Item(x, 4).Value.ToString()
-                            d = CheckSheet1.Item(y, 4).Value.ToString()
+                            c = InfoSheet1.Item(x, 3).Value.ToString()
+                            d = CheckSheet1.Item(y, 3).Value.ToString()
                             c = Math.Round(c / Tolerance) * Tolerance
                             d = Math.Round(d / Tolerance) * Tolerance
                             If c <> d Then

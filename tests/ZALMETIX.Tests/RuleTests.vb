@@ -31,32 +31,39 @@ Public Class RuleTests
     End Sub
 
     ''' <summary>
-    ''' Exports walls 100 and 101, saves that as the comparison, then exports the model with the edits
-    ''' and compares the two.
+    ''' Exports walls 100 and 101 and floor 200, saves that as the comparison, then exports the model
+    ''' with the edits and compares the two in the window it returns.
     ''' </summary>
-    Private Function Compared(materials As Boolean, ParamArray edits As String()) As IRange
+    Private Function Compared(materials As Boolean, ParamArray edits As String()) As Form
         OpenModel(WithIDs)
-        SelectElements(100, 101)
+        SelectElements(100, 101, 200)
         Dim old = SaveAs(Coordination(), "old.xlsx")
         OpenModel(WithIDs.Concat(edits).ToArray)
-        SelectElements(100, 101)
+        SelectElements(100, 101, 200)
         Dim frm = Coordination()
         Answer("OK", Sub(d) Settings(d, materials, 10D))
         Click(frm, "Settings")
         OpenFile(frm, old)
         Click(frm, "Compare")
-        Return Cells(frm, "Walls")
+        Return frm
     End Function
 
     <Fact>
     Public Sub CompareSnapsNumbersToTheToleranceAndComparesMaterialsOnlyWhenAsked()
-        Dim walls = Compared(False, "100 Unconnected Height=3004", "100 materials=11", "101 Unconnected Height=3006")
+        Dim walls = Cells(Compared(False, "100 Unconnected Height=3004", "100 materials=11", "101 Unconnected Height=3006"), "Walls")
         Assert.Equal({"101", "Height", Nothing}, {walls(1, 0).Value, walls(1, 1).Value, walls(2, 0).Value})
 
-        walls = Compared(True, "100 Unconnected Height=3004", "100 materials=11")
+        Dim frm = Compared(True, "100 Unconnected Height=3004", "100 materials=11")
+        walls = Cells(frm, "Walls")
         Assert.Equal({"100", "Material", Nothing}, {walls(1, 0).Value, walls(1, 1).Value, walls(2, 0).Value})
         Answer("OK", Sub(d) Settings(d, False, 10D))
-        Click(Application.OpenForms.Cast(Of Form).Last, "Settings")
+        Click(frm, "Settings")
+    End Sub
+
+    <Fact>
+    Public Sub CompareNamesEachChangedFloorValueAfterItsOwnColumn()
+        Dim floors = Cells(Compared(False, "200 Height Offset From Level=100"), "Floors")
+        Assert.Equal({"200", "Level Offset", Nothing}, {floors(1, 0).Value, floors(1, 1).Value, floors(2, 0).Value})
     End Sub
 
     <Fact>
@@ -69,8 +76,8 @@ Public Class RuleTests
         SelectRows(frm, "Walls", 2, 2)
         Assert.Equal({101}, Selected())
 
-        Dim walls = Compared(False, "101 Managed Coordination ID=t|999")
-        frm = Application.OpenForms.Cast(Of Form).Last
+        frm = Compared(False, "101 Managed Coordination ID=t|999")
+        Dim walls = Cells(frm, "Walls")
         Click(frm, "Dynamic Link")
         Click(frm, "Toggle ID")
         Assert.Equal({"None(101)", "Not present in this model"}, {walls(1, 7).Value, walls(2, 1).Value})
@@ -118,8 +125,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub ApplyStatusWritesOnlyMarkedRowsOfElementsInTheModel()
-        Dim walls = Compared(False, "100 Unconnected Height=3500", "101 Managed Coordination ID=t|999")
-        Dim frm = Application.OpenForms.Cast(Of Form).Last
+        Dim frm = Compared(False, "100 Unconnected Height=3500", "101 Managed Coordination ID=t|999")
         SelectRows(frm, "Walls", 1, 1)
         Click(frm, "Approved")
         SelectRows(frm, "Walls", 3, 3)

@@ -22,6 +22,7 @@ Public Class StatusUpdateTests
         OpenModel("100 Managed Coordination ID=t|100", "101 Managed Coordination ID=t|101")
         Modify(100, "Unconnected Height", "3500")
         Modify(101, "Unconnected Height", "3500")
+        Modify(200, "Thickness", "300")
         Dim frm = Run(New ZALMETIXStatUpdate)
 
         Click(frm, "Dynamic Link")
@@ -35,10 +36,11 @@ Public Class StatusUpdateTests
 
         Assert.Equal("Pending", Param(100, "Coordination Status"))
         Assert.Equal("Ignore", Param(101, "Coordination Status"))
+        Assert.Null(Param(200, "Coordination Status"))
         Assert.Matches("^\d+/\d+/\d+ - \d+:\d+:\d+ - \(\d+\)\|100$", Param(100, "Managed Coordination ID"))
         Assert.Empty(RecordsOffice.strIDs)
-        Modify(200, "Thickness", "300")
-        Assert.Equal({"200"}, RecordsOffice.strIDs)
+        Modify(300, "Width", "700")
+        Assert.Equal({"300"}, RecordsOffice.strIDs)
         Click(frm, "Clear")
         Assert.Empty(RecordsOffice.strIDs)
     End Sub
