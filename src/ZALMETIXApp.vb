@@ -4,7 +4,7 @@ Imports Autodesk.Revit.UI
 
 ''' <summary>
 ''' The add-in's application: while Revit runs it records in RecordsOffice every element that a user
-''' modifies and that carries the status parameter.
+''' modifies and that carries the status parameter, once, with its latest status and managed ID.
 ''' </summary>
 Public Class ZALMETIXApp
     Implements IExternalApplication
@@ -32,9 +32,15 @@ Public Class ZALMETIXApp
             If pStatus Is Nothing Then Continue For
 
             Dim pID As Parameter = el.LookupParameter(ReturnIDstring())
-            RecordsOffice.strIDs.Add(id.IntegerValue.ToString)
-            RecordsOffice.strStats.Add(pStatus.AsString)
-            RecordsOffice.strManagedIDs.Add(If(pID Is Nothing, Nothing, pID.AsString))
+            Dim i As Integer = RecordsOffice.strIDs.IndexOf(id.IntegerValue.ToString)
+            If i < 0 Then
+                RecordsOffice.strIDs.Add(id.IntegerValue.ToString)
+                RecordsOffice.strStats.Add(pStatus.AsString)
+                RecordsOffice.strManagedIDs.Add(If(pID Is Nothing, Nothing, pID.AsString))
+            Else
+                RecordsOffice.strStats(i) = pStatus.AsString
+                RecordsOffice.strManagedIDs(i) = If(pID Is Nothing, Nothing, pID.AsString)
+            End If
         Next
     End Sub
 

@@ -3,17 +3,19 @@ Public Class StatusUpdateTests
     Inherits Harness
 
     <Fact>
-    Public Sub StatusUpdateListsTheElementsModifiedSinceStartUp()
-        OpenModel("100 Managed Coordination ID=t|100", "200 Coordination Status=Rejected")
+    Public Sub StatusUpdateListsEachModifiedElementOnceWithItsLatestStatus()
+        OpenModel("100 Managed Coordination ID=t|100", "100 Coordination Status=Approved", "200 Managed Coordination ID=t|200",
+                  "200 Coordination Status=Rejected")
         Modify(100, "Unconnected Height", "3500")
+        Modify(100, "Coordination Status", "Pending")
         Modify(200, "Thickness", "300")
 
         Dim frm = Run(New ZALMETIXStatUpdate)
 
         Dim list = Cells(frm, "Modifications")
         Assert.Equal({"ID", "Status", "Managed ID"}, {list(0, 0).Value, list(0, 1).Value, list(0, 2).Value})
-        Assert.Equal({"100", Nothing, "t|100"}, {list(1, 0).Value, list(1, 1).Value, list(1, 2).Value})
-        Assert.Equal({"200", "Rejected"}, {list(2, 0).Value, list(2, 1).Value})
+        Assert.Equal({"100", "Pending", "t|100"}, {list(1, 0).Value, list(1, 1).Value, list(1, 2).Value})
+        Assert.Equal({"200", "Rejected", "t|200"}, {list(2, 0).Value, list(2, 1).Value, list(2, 2).Value})
         Assert.Null(list(3, 0).Value)
     End Sub
 
