@@ -17,7 +17,6 @@ Namespace Autodesk.Revit.DB
     End Enum
 
     Public Enum StorageType
-        None
         [Integer]
         [Double]
         [String]
@@ -460,8 +459,6 @@ Namespace Autodesk.Revit.DB.Structure
     Public Enum StructuralWallUsage
         NonBearing
         Bearing
-        Shear
-        Combined
     End Enum
 
 End Namespace

@@ -31,9 +31,7 @@ End Namespace
 Namespace Autodesk.Revit.UI
 
     Public Enum Result
-        Failed = -1
         Succeeded = 0
-        Cancelled = 1
     End Enum
 
     Public Interface IExternalCommand

@@ -4,22 +4,17 @@
 Namespace System.Windows.Forms
 
     Public Enum RibbonOrbStyle
-        Office_2007
         Office_2010
         Office_2013
     End Enum
 
     Public Enum RibbonTheme
         Blue
-        Black
-        Green
-        Purple
     End Enum
 
     Public Enum RibbonButtonStyle
         Normal
         DropDown
-        SplitDropDown
     End Enum
 
     ''' <summary>

@@ -7,7 +7,6 @@ Namespace SpreadsheetGear
 
     Public Enum FileFormat
         OpenXMLWorkbook
-        CSV
     End Enum
 
     Public Interface IWorkbookSet
@@ -16,7 +15,6 @@ Namespace SpreadsheetGear
 
     Public Interface IWorkbook
         Property Name As String
-        ReadOnly Property WorkbookSet As IWorkbookSet
         ReadOnly Property Worksheets As Worksheets
         Property ActiveWorksheet As IWorksheet
         Sub SaveAs(filename As String, fileFormat As FileFormat)
@@ -35,7 +33,6 @@ Namespace SpreadsheetGear
         Inherits IEnumerable
         Default ReadOnly Property Item(row As Integer, column As Integer) As IRange
         Property Value As Object
-        ReadOnly Property Worksheet As IWorksheet
         ReadOnly Property Row As Integer
         ReadOnly Property Column As Integer
         ReadOnly Property RowCount As Integer
@@ -109,12 +106,12 @@ Namespace SpreadsheetGear
     Friend Class Workbook
         Implements IWorkbook
         Public Property Name As String Implements IWorkbook.Name
-        Public ReadOnly Property WorkbookSet As IWorkbookSet Implements IWorkbook.WorkbookSet
+        Private ReadOnly owner As IWorkbookSet
         Public ReadOnly Property Worksheets As Worksheets Implements IWorkbook.Worksheets
         Private active As IWorksheet
 
         Public Sub New(owner As IWorkbookSet, name As String)
-            WorkbookSet = owner
+            Me.owner = owner
             Me.Name = name
             Worksheets = New Worksheets(Me)
         End Sub
@@ -148,7 +145,7 @@ Namespace SpreadsheetGear
         End Sub
 
         Public Sub Close() Implements IWorkbook.Close
-            WorkbookSet.Workbooks.Remove(Me)
+            owner.Workbooks.Remove(Me)
         End Sub
 
         Friend Shared Function LocalPath(filename As String) As String
@@ -254,12 +251,6 @@ Namespace SpreadsheetGear
         Default Public ReadOnly Property Item(row As Integer, column As Integer) As IRange Implements IRange.Item
             Get
                 Return New Range(sheet, Me.Row + row, Me.Column + column, 1, 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Worksheet As IWorksheet Implements IRange.Worksheet
-            Get
-                Return sheet
             End Get
         End Property
 

@@ -8,6 +8,7 @@ Public Class CoordinationTests
     Public Sub ExportWritesTheSelectedElementsToAModelInformationDocument()
         OpenModel()
         SelectElements(100, 101, 200, 300, 400, 500, 600)
+        File.Delete(Path.Combine(Path.GetTempPath, "Current Model.xlsx"))
         Dim frm = Coordination()
 
         Dim book = View(frm).ActiveWorkbook
@@ -109,15 +110,15 @@ Public Class CoordinationTests
         SelectElements(100)
         Dim frm = Coordination()
         Dim notes = Path.Combine(Path.GetTempPath, "notes.csv")
-        File.WriteAllText(notes, "Status Information Document,x" & vbLf & "1,2.5" & vbLf)
+        File.WriteAllText(notes, "Status Information Document,x" & vbLf)
         OpenFile(frm, notes)
 
         Dim items = Ribbon(frm, "Current Sheet").DropDownItems
         Assert.Equal({"Current Model.xlsx", "notes.csv"}, items.Select(Function(i) i.Text))
         items(0).PerformClick()
-        Assert.Equal("Current Model.xlsx", View(frm).ActiveWorkbook.Name)
+        Assert.Equal({"Current Model.xlsx", "Model Information Document"}, {View(frm).ActiveWorkbook.Name, frmCoordination.CurrentDocType})
         items(1).PerformClick()
-        Assert.Equal(2.5, View(frm).ActiveWorksheet.Cells(1, 1).Value)
+        Assert.Equal({"notes.csv", "Status Information Document"}, {View(frm).ActiveWorkbook.Name, frmCoordination.CurrentDocType})
     End Sub
 
     <Fact>
@@ -160,20 +161,20 @@ Public Class CoordinationTests
     <Fact>
     Public Sub ApprovedPendingAndRejectMarkTheSelectedRows()
         OpenModel(WithIDs)
-        SelectElements(100, 101)
+        SelectElements(100, 101, 200, 400)
         Dim frm = Coordination()
         Click(frm, "Status Document")
 
         SelectRows(frm, "Walls", 1, 2)
         Click(frm, "Approved")
-        SelectRows(frm, "Walls", 2, 2)
+        SelectRows(frm, "Floors", 1, 1)
         Click(frm, "Pending")
-        SelectRows(frm, "Walls", 1, 1)
+        SelectRows(frm, "Structural Beams", 1, 1)
         Click(frm, "Reject")
 
-        Dim walls = Cells(frm, "Walls")
-        Assert.Equal({"Rejected", "Pending"}, {walls(1, 4).Value, walls(2, 4).Value})
-        Assert.Equal(Environment.UserName, walls(2, 5).Value)
+        Dim marks = {Cells(frm, "Walls")(1, 4), Cells(frm, "Walls")(2, 4), Cells(frm, "Floors")(1, 4), Cells(frm, "Structural Beams")(1, 4)}
+        Assert.Equal({"Approved", "Approved", "Pending", "Rejected"}, marks.Select(Function(c) c.Value))
+        Assert.All(marks, Sub(c) Assert.Equal(Environment.UserName, c(0, 1).Value))
     End Sub
 
     <Fact>

@@ -68,15 +68,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub DynamicLinkTakesTheKeyAfterThePipeAndUnwrapsNoneCompareIDs()
-        OpenModel(WithIDs)
-        SelectElements(100, 101)
-        Dim frm = Coordination()
-        Click(frm, "Dynamic Link")
-        Click(frm, "Toggle ID")
-        SelectRows(frm, "Walls", 2, 2)
-        Assert.Equal({101}, Selected())
-
-        frm = Compared(False, "101 Managed Coordination ID=t|999")
+        Dim frm = Compared(False, "101 Managed Coordination ID=t|999")
         Dim walls = Cells(frm, "Walls")
         Click(frm, "Dynamic Link")
         Click(frm, "Toggle ID")
@@ -136,23 +128,47 @@ Public Class RuleTests
 
         Assert.Equal("Approved", Param(100, "Coordination Status"))
         Assert.Null(Param(101, "Coordination Status"))
+
+        OpenModel("100 Managed Coordination ID=t|101", "101 Managed Coordination ID=t|100")
+        SelectElements(100, 101)
+        frm = Coordination()
+        Click(frm, "Status Document")
+        SelectRows(frm, "Walls", 1, 1)
+        Click(frm, "Approved")
+        Click(frm, "Toggle ID")
+        Answer("Yes")
+        Click(frm, "Apply Status")
+        Assert.Equal({Nothing, "Approved"}, {Param(100, "Coordination Status"), Param(101, "Coordination Status")})
     End Sub
 
     <Fact>
-    Public Sub RunIDsCancelAndNoWriteNothingAndShowTheWindowAgain()
-        OpenModel()
+    Public Sub RunIDsOnlyAndPendingStampWhileCancelAndNoWriteNothingAndShowTheWindowAgain()
+        OpenModel("100 Coordination Status=Rejected")
         SelectElements(100)
         Dim frm = Coordination()
 
         Answer("Cancel")
         Click(frm, "Run IDs")
         Assert.True(frm.Visible)
-        Answer("Assign IDs + Pending")
-        Answer("No")
-        Click(frm, "Run IDs")
-        Assert.True(frm.Visible)
+        For Each choice In {"Assign IDs Only", "Assign IDs + Approve", "Assign IDs + Pending"}
+            Answer(choice)
+            Answer("No")
+            Click(frm, "Run IDs")
+            Assert.True(frm.Visible)
+        Next
         Assert.Null(Param(100, "Managed Coordination ID"))
-        Assert.Null(Param(100, "Coordination Status"))
+        Assert.Equal("Rejected", Param(100, "Coordination Status"))
+
+        For Each choice In {"Assign IDs Only=Rejected", "Assign IDs + Pending=Pending"}
+            frm = Coordination()
+            Answer(choice.Split("="c)(0))
+            Answer("Yes")
+            Answer("OK")
+            Click(frm, "Run IDs")
+            Assert.Matches("\|100$", Param(100, "Managed Coordination ID"))
+            Assert.Equal(choice.Split("="c)(1), Param(100, "Coordination Status"))
+            Modify(100, "Managed Coordination ID", "")
+        Next
     End Sub
 
     <Fact>

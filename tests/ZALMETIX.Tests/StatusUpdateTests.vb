@@ -21,28 +21,25 @@ Public Class StatusUpdateTests
 
     <Fact>
     Public Sub PendingIgnoreApplyClearAndDynamicLinkWorkOnTheListedElements()
-        OpenModel("100 Managed Coordination ID=t|100", "101 Managed Coordination ID=t|101")
-        Modify(100, "Unconnected Height", "3500")
-        Modify(101, "Unconnected Height", "3500")
-        Modify(200, "Thickness", "300")
+        OpenModel()
+        For Each id In {100, 101, 200, 300, 400}
+            Modify(id, "Managed Coordination ID", "t|" & id)
+        Next
         Dim frm = Run(New ZALMETIXStatUpdate)
 
         Click(frm, "Dynamic Link")
         SelectRows(frm, "Modifications", 1, 2)
         Assert.Equal({100, 101}, Selected())
-        SelectRows(frm, "Modifications", 1, 1)
         Click(frm, "Pending")
-        SelectRows(frm, "Modifications", 2, 2)
+        SelectRows(frm, "Modifications", 3, 4)
         Click(frm, "Ignore")
         Click(frm, "Apply")
 
-        Assert.Equal("Pending", Param(100, "Coordination Status"))
-        Assert.Equal("Ignore", Param(101, "Coordination Status"))
-        Assert.Null(Param(200, "Coordination Status"))
+        Assert.Equal({"Pending", "Pending", "Ignore", "Ignore", Nothing}, {100, 101, 200, 300, 400}.Select(Function(i) Param(i, "Coordination Status")))
         Assert.Matches("^\d+/\d+/\d+ - \d+:\d+:\d+ - \(\d+\)\|100$", Param(100, "Managed Coordination ID"))
         Assert.Empty(RecordsOffice.strIDs)
-        Modify(300, "Width", "700")
-        Assert.Equal({"300"}, RecordsOffice.strIDs)
+        Modify(500, "Volume", "0.3")
+        Assert.Equal({"500"}, RecordsOffice.strIDs)
         Click(frm, "Clear")
         Assert.Empty(RecordsOffice.strIDs)
     End Sub
