@@ -107,14 +107,17 @@ Public Class frmChanges
             Dim idlist As List(Of Integer) = New List(Of Integer)
             Dim i As Integer = 0 + CurrRow
             Me.WorkbookView1.GetLock()
-            ' Reads column 0 of each selected row; an empty cell throws on ToString and a
-            ' non-numeric one throws in CInt.
+            ' Reads column 0 of each selected row; a row whose cell is empty or not a number is
+            ' passed over.
             Do Until newrow = currRange.RowCount
                 Dim wb As IWorkbook = Me.WorkbookView1.ActiveWorkbook
                 Dim cells As IRange = wb.ActiveWorksheet.Cells
-                Dim newIID As String = cells(i, 0).Value.ToString
-                Dim newIIDint As Integer = CInt(newIID)
-                idlist.Add(newIIDint)
+                Try
+                    Dim newIID As String = cells(i, 0).Value.ToString
+                    Dim newIIDint As Integer = CInt(newIID)
+                    idlist.Add(newIIDint)
+                Catch ex As Exception
+                End Try
                 newrow += 1
                 i += 1
             Loop
@@ -144,6 +147,7 @@ Public Class frmChanges
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
         Dim myT2 As Transaction = Nothing
         myT2 = New Transaction(doc.Document, "Coordination Tool")
+        myT2.Start()
         Dim targetElementId As ElementId = New ElementId(System.Convert.ToInt32(iiid))
         Dim targetList = New List(Of ElementId)
         targetList.Add(targetElementId)
@@ -154,6 +158,7 @@ Public Class frmChanges
         Catch ex As Exception
             MsgBox("Could not locate the element in the current model.", vbInformation, "ZALMETIX")
             myT2.Commit()
+            Exit Sub
         End Try
         myT2.Commit()
     End Sub
@@ -163,6 +168,7 @@ Public Class frmChanges
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
         Dim myT2 As Transaction = Nothing
         myT2 = New Transaction(doc.Document, "Coordination Tool")
+        myT2.Start()
         For Each unid In iiid
             Dim targetElementId As ElementId = New ElementId(System.Convert.ToInt32(unid))
             targetList.Add(targetElementId)
@@ -172,6 +178,7 @@ Public Class frmChanges
         Catch ex As Exception
             MsgBox("Could not locate the element in the current model.", vbInformation, "ZALMETIX")
             myT2.Commit()
+            Exit Sub
         End Try
         myT2.Commit()
     End Sub
@@ -210,6 +217,7 @@ Public Class frmChanges
         Dim myT2 As Transaction = Nothing
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
         myT2 = New Transaction(doc.Document, "Coordination Update")
+        myT2.Start()
 
         ' UsedRange starts at the header row, so subtracting one and starting at 1 covers exactly
         ' the data rows.
@@ -217,6 +225,7 @@ Public Class frmChanges
             Dim id As Integer
             Dim stat As String
 
+            id = -1
             stat = Nothing
             Try
                 id = Convert.ToInt32(cells(i, 0).Value.ToString)
@@ -345,9 +354,12 @@ Public Class frmChanges
             Do Until newrow = currRange.RowCount
                 Dim wb As IWorkbook = Me.WorkbookView1.ActiveWorkbook
                 Dim cells As IRange = wb.ActiveWorksheet.Cells
-                Dim newIID As String = cells(i, 0).Value.ToString
-                Dim newIIDint As Integer = CInt(newIID)
-                idlist.Add(newIIDint)
+                Try
+                    Dim newIID As String = cells(i, 0).Value.ToString
+                    Dim newIIDint As Integer = CInt(newIID)
+                    idlist.Add(newIIDint)
+                Catch ex As Exception
+                End Try
                 newrow += 1
                 i += 1
             Loop

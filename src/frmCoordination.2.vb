@@ -164,6 +164,7 @@ Partial Public Class frmCoordination
 
         Dim t As Transaction = Nothing
         t = New Transaction(doc.Document, "Coordination Tool")
+        t.Start()
         Dim ids As List(Of ElementId) = New List(Of ElementId)
 
         Dim id As ElementId
@@ -229,6 +230,7 @@ Partial Public Class frmCoordination
         Catch ex As Exception
             MsgBox("Could not locate the element in the current model.", vbInformation, "ZALMETIX")
             t.Commit()
+            Exit Sub
         End Try
         t.Commit()
 
@@ -243,9 +245,11 @@ Partial Public Class frmCoordination
 
         Dim t As Transaction = Nothing
         t = New Transaction(doc.Document, "Coordination Tool")
+        t.Start()
         Dim ids As List(Of ElementId) = New List(Of ElementId)
         For Each iid As Integer In iiid
             Dim id As ElementId
+            id = Nothing
             If IDMode = 0 Then
                 id = New ElementId(Convert.ToInt32(iid))
             Else
@@ -299,6 +303,7 @@ Partial Public Class frmCoordination
         Catch ex As Exception
             MsgBox("Could not locate the element in the current model.", vbInformation, "ZALMETIX")
             t.Commit()
+            Exit Sub
         End Try
         t.Commit()
 

@@ -69,8 +69,7 @@ Partial Public Class frmCoordination
 
     ''' <summary>
     ''' Hides this form while frmIDS is shown modally, then reads RunIDS to pick the mode: "Cancel",
-    ''' "All", "All + Approve" or "Pending". Any other value goes straight to the commit and closes
-    ''' the form.
+    ''' "All", "All + Approve" or "Pending". Any other value writes nothing and closes the form.
     ''' </summary>
     Private Sub RibbonButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButton2.Click
 
@@ -94,6 +93,7 @@ Partial Public Class frmCoordination
                 Me.Visible = True
                 Exit Sub
             End If
+            Transaction1.Start()
             ' Errors outside the per-element Try are swallowed here, and the commit below still
             ' runs.
             Try
@@ -143,6 +143,7 @@ Partial Public Class frmCoordination
                 Me.Visible = True
                 Exit Sub
             End If
+            Transaction1.Start()
             Try
 
                 Dim curDoc As RDB.Document = doc.Document
@@ -187,6 +188,7 @@ Partial Public Class frmCoordination
                 Me.Visible = True
                 Exit Sub
             End If
+            Transaction1.Start()
             Try
 
                 Dim curDoc As RDB.Document = doc.Document
@@ -223,8 +225,6 @@ Partial Public Class frmCoordination
         End If
 
 
-        Transaction1.Commit()
-
         Me.Visible = True
         Me.Close()
 
@@ -243,6 +243,7 @@ Partial Public Class frmCoordination
         Dim Transaction1 As RDB.Transaction = Nothing
         Dim doc As RUI.UIDocument = Rvtapp.ActiveUIDocument
         Transaction1 = New RDB.Transaction(doc.Document, "Coordination Tool")
+        Transaction1.Start()
 
         Try
 
@@ -302,6 +303,7 @@ Partial Public Class frmCoordination
         Dim Transaction1 As RDB.Transaction = Nothing
         Dim doc As RUI.UIDocument = Rvtapp.ActiveUIDocument
         Transaction1 = New RDB.Transaction(doc.Document, "Coordination Tool")
+        Transaction1.Start()
 
         Try
 

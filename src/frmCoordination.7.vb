@@ -133,6 +133,7 @@ Partial Public Class frmCoordination
         Dim uidoc As UIDocument
         uidoc = Rvtapp.ActiveUIDocument
         tr = New Transaction(uidoc.Document, "Coordination Tool")
+        tr.Start()
 
         'Set Variables
         Dim elementid As Int32

@@ -67,7 +67,7 @@ Public Partial Class SearchFamily
         m_lstSelectPath = New List(Of Integer)()
         m_lstPathIndex = New List(Of Integer)()
 
-        thumbCreator = New ThumbnailCreator(128, 128)
+        thumbCreator = New ThumbnailCreator(m_nSize, m_nSize)
         Dim sSettingFile As String = GetSettingFilePath()
         If (IO.File.Exists(sSettingFile)) Then
             Dim reader As StreamReader = File.OpenText(sSettingFile)
@@ -306,13 +306,21 @@ Public Partial Class SearchFamily
         Return lstIdx
     End Function
 
+    <System.Runtime.InteropServices.DllImport("gdi32.dll")>
+    Private Shared Function DeleteObject(ByVal hObject As System.IntPtr) As Boolean
+    End Function
+
     ''' <summary>
     ''' Any failure while reading the thumbnail falls back to the bundled icon for the current size.
+    ''' The GDI bitmap and the drawing bitmap are freed once the image source is made from them.
     ''' </summary>
     Private Function ExtractRevitImage(ByVal path As String) As System.Windows.Media.ImageSource
         Try
             Dim iconImg As System.Drawing.Bitmap = thumbCreator.GetThumbNail(path)
-            Dim convertedBmp As System.Windows.Media.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(iconImg.GetHbitmap, System.IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+            Dim hBitmap As System.IntPtr = iconImg.GetHbitmap
+            Dim convertedBmp As System.Windows.Media.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, System.IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+            DeleteObject(hBitmap)
+            iconImg.Dispose()
             Return convertedBmp
 
         Catch ex As Exception

@@ -127,6 +127,7 @@ Namespace Autodesk.Revit.DB
         End Function
 
         Private Function Store(newValue As Object) As Boolean
+            owner.Document.Modifying()
             value = newValue
             owner.Document.Changed.Add(owner.Id)
             Return True
@@ -340,13 +341,20 @@ Namespace Autodesk.Revit.DB
             Me.name = name
         End Sub
 
+        ''' <summary>
+        ''' As in Revit, a document has one open transaction at a time.
+        ''' </summary>
         Public Sub Start()
+            If document.OpenTransaction IsNot Nothing Then Throw New InvalidOperationException("Another transaction is open in the document.")
+            document.OpenTransaction = Me
         End Sub
 
         ''' <summary>
-        ''' Lenient: no Start is needed, and a second Commit reports only what changed since.
+        ''' Ends the started transaction and reports the elements changed while it was open.
         ''' </summary>
         Public Sub Commit()
+            If document.OpenTransaction IsNot Me Then Throw New InvalidOperationException("The transaction has not been started.")
+            document.OpenTransaction = Nothing
             Dim ids = document.Changed.Distinct.ToList
             document.Changed.Clear()
             document.Application.RaiseDocumentChanged(New Events.DocumentChangedEventArgs(document, ids, name))
@@ -368,6 +376,7 @@ Namespace Autodesk.Revit.DB
         Public ReadOnly Property Application As ApplicationServices.Application
         Friend ReadOnly Elements As New List(Of Element)
         Friend ReadOnly Changed As New List(Of ElementId)
+        Friend OpenTransaction As Transaction
 
         Friend Sub New(application As ApplicationServices.Application, path As String)
             Me.Application = application
@@ -419,6 +428,13 @@ Namespace Autodesk.Revit.DB
             Return el
         End Function
 
+        ''' <summary>
+        ''' As in Revit, the model changes only inside a started transaction.
+        ''' </summary>
+        Friend Sub Modifying()
+            If OpenTransaction Is Nothing Then Throw New InvalidOperationException("Attempt to modify the model outside of transaction.")
+        End Sub
+
         Public Function GetElement(id As ElementId) As Element
             Return Elements.FirstOrDefault(Function(e) e.Id.Equals(id))
         End Function
@@ -428,6 +444,7 @@ Namespace Autodesk.Revit.DB
         ''' </summary>
         Public Function LoadFamily(filename As String) As Boolean
             If Not File.Exists(filename) Then Return False
+            Modifying()
             Dim el = Add("Family", Elements.Max(Function(e) e.Id.IntegerValue) + 1, Path.GetFileNameWithoutExtension(filename), {"path=" & filename})
             Changed.Add(el.Id)
             Return True

@@ -38,6 +38,7 @@ Namespace SpreadsheetGear.Windows.Forms
         Private book As IWorkbook
         Private locks As Integer
         Private drawing As Boolean
+        Private pressed, changedWhilePressed As Boolean
         Private shownSheet As IWorksheet
 
         Public Sub New()
@@ -46,7 +47,14 @@ Namespace SpreadsheetGear.Windows.Forms
             Controls.Add(tabs)
             AddHandler grid.CellStateChanged, AddressOf GridSelectionChanged
             AddHandler grid.CellValueChanged, AddressOf GridCellValueChanged
-            AddHandler grid.Click, Sub() OnClick(EventArgs.Empty)
+            AddHandler grid.MouseDown, Sub() pressed = True
+            AddHandler grid.KeyDown, Sub() pressed = True
+            AddHandler grid.Click, Sub()
+                                       Released()
+                                       OnClick(EventArgs.Empty)
+                                   End Sub
+            AddHandler grid.MouseUp, Sub() Released()
+            AddHandler grid.KeyUp, Sub() Released()
             AddHandler tabs.SelectedIndexChanged, AddressOf TabChosen
             Redraw()
         End Sub
@@ -129,10 +137,31 @@ Namespace SpreadsheetGear.Windows.Forms
         End Sub
 
         ''' <summary>
-        ''' Raises RangeSelectionChanged with the rectangle around the selected cells.
+        ''' A cell selected in code raises RangeSelectionChanged at once; a click or key changes the
+        ''' cells one at a time (Mono reports a deselection as a change to None), so the change is
+        ''' raised once, when the button or key is released.
         ''' </summary>
         Private Sub GridSelectionChanged(sender As Object, e As DataGridViewCellStateChangedEventArgs)
-            If drawing OrElse e.StateChanged <> DataGridViewElementStates.Selected OrElse grid.SelectedCells.Count = 0 Then Return
+            If drawing OrElse e.StateChanged <> DataGridViewElementStates.Selected AndAlso Not pressed Then Return
+            If pressed Then
+                changedWhilePressed = True
+            Else
+                RaiseRangeSelectionChanged()
+            End If
+        End Sub
+
+        Private Sub Released()
+            pressed = False
+            If Not changedWhilePressed Then Return
+            changedWhilePressed = False
+            RaiseRangeSelectionChanged()
+        End Sub
+
+        ''' <summary>
+        ''' Raises RangeSelectionChanged with the rectangle around the selected cells.
+        ''' </summary>
+        Private Sub RaiseRangeSelectionChanged()
+            If grid.SelectedCells.Count = 0 Then Return
             Dim selected = grid.SelectedCells.Cast(Of DataGridViewCell)()
             Dim top = selected.Min(Function(c) c.RowIndex), left = selected.Min(Function(c) c.ColumnIndex)
             Dim area As New Range(ActiveWorksheet, top, left,

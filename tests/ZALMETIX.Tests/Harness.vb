@@ -63,6 +63,7 @@ Public MustInherit Class Harness
     ''' </summary>
     Protected Sub Modify(id As Integer, name As String, value As String)
         Dim t As New Transaction(Doc, "Modify")
+        t.Start()
         Doc.GetElement(New ElementId(id)).LookupParameter(name).Set(value)
         t.Commit()
     End Sub

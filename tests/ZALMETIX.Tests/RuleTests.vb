@@ -68,15 +68,17 @@ Public Class RuleTests
 
     <Fact>
     Public Sub DynamicLinkTakesTheKeyAfterThePipeAndUnwrapsNoneCompareIDs()
-        Dim frm = Compared(False, "101 Managed Coordination ID=t|999")
+        Dim frm = Compared(False, "100 Unconnected Height=3500", "101 Managed Coordination ID=t|999")
         Dim walls = Cells(frm, "Walls")
         Click(frm, "Dynamic Link")
         Click(frm, "Toggle ID")
-        Assert.Equal({"None(101)", "Not present in this model"}, {walls(1, 7).Value, walls(2, 1).Value})
-        SelectRows(frm, "Walls", 2, 2)
+        Assert.Equal({"None(101)", "Not present in this model"}, {walls(2, 7).Value, walls(3, 1).Value})
+        SelectRows(frm, "Walls", 3, 3)
         Assert.Empty(Shown.Where(Function(s) s.StartsWith("Could not")))
-        SelectRows(frm, "Walls", 1, 1)
+        SelectRows(frm, "Walls", 2, 2)
         Assert.Equal("Could not locate the element in the current model.", Shown.Last)
+        SelectRows(frm, "Walls", 1, 2)
+        Assert.Equal(2, Shown.Where(Function(s) s.StartsWith("Could not")).Count)
     End Sub
 
     <Fact>
@@ -84,6 +86,7 @@ Public Class RuleTests
         OpenModel()
         Dim height = Doc.GetElement(New ElementId(100)).LookupParameter("Unconnected Height")
         Dim status = Doc.GetElement(New ElementId(100)).LookupParameter("Coordination Status")
+        Call New Transaction(Doc, "Modify").Start()
 
         frmCoordination.SetParameterValue(height, "3500")
         Assert.Equal("3500", height.AsValueString)
@@ -193,6 +196,7 @@ Public Class RuleTests
         Modify(1, "Elevation", "100")
         For Each tool In {"Coordination Tool", "Coordination Update"}
             Dim t As New Transaction(Doc, tool)
+            t.Start()
             Doc.GetElement(New ElementId(100)).LookupParameter("Coordination Status").Set("Approved")
             t.Commit()
         Next

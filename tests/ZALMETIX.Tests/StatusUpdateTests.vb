@@ -31,6 +31,12 @@ Public Class StatusUpdateTests
         SelectRows(frm, "Modifications", 1, 2)
         Assert.Equal({100, 101}, Selected())
         Click(frm, "Pending")
+        SelectRows(frm, "Modifications", 5, 6)
+        Assert.Equal({400}, Selected())
+        View(frm).Controls.OfType(Of DataGridView).Single()(0, 6).Value = "999"
+        Answer("OK")
+        SelectRows(frm, "Modifications", 6, 6)
+        Assert.Equal({"Could not locate the element in the current model."}, Shown)
         SelectRows(frm, "Modifications", 3, 4)
         Click(frm, "Ignore")
         Click(frm, "Apply")
