@@ -142,7 +142,7 @@ Namespace SpreadsheetGear.Windows.Forms
         ''' raised once, when the button or key is released.
         ''' </summary>
         Private Sub GridSelectionChanged(sender As Object, e As DataGridViewCellStateChangedEventArgs)
-            If drawing OrElse e.StateChanged <> DataGridViewElementStates.Selected AndAlso Not pressed Then Return
+            If drawing OrElse (e.StateChanged <> DataGridViewElementStates.Selected AndAlso Not pressed) Then Return
             If pressed Then
                 changedWhilePressed = True
             Else
