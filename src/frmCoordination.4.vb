@@ -38,7 +38,13 @@ Partial Public Class frmCoordination
         Dim wb As IWorkbook = WorkbookView1.ActiveWorkbook
         ' GetTempPath already ends in a separator. The doubled separator still resolves on
         ' Windows, and each run overwrites the same "Current Model.xlsx".
-        wb.SaveAs(System.IO.Path.GetTempPath & "\" & "Current Model.xlsx", SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+        ' A file that cannot be written (still open elsewhere) ends the run with the lock released.
+        Try
+            wb.SaveAs(System.IO.Path.GetTempPath & "\" & "Current Model.xlsx", SpreadsheetGear.FileFormat.OpenXMLWorkbook)
+        Catch ex As Exception
+            WorkbookView1.ReleaseLock()
+            Throw
+        End Try
 
 
         ' This is read after SaveAs, so it holds the name of the saved file.
@@ -91,6 +97,7 @@ Partial Public Class frmCoordination
 
             Dim inst As New frmShowWhat
             inst.ShowDialog()
+            inst.Dispose()
 
         Else
             ElSet = ""
@@ -121,7 +128,7 @@ Partial Public Class frmCoordination
             ' Each selected element is fetched, filtered by status and then written to every sheet
             ' whose test it passes. An exception not caught by an inner block ends the loop for
             ' all remaining elements, but the commit below still runs.
-            For i = 0 To selset.Count
+            For i = 0 To selset.Count - 1
                 Dim el As Element = doc.GetElement(selset(i))
 
                 Dim st As String

@@ -102,7 +102,7 @@ Partial Public Class frmCoordination
                 ' Get the set of all elements selected in the GUI by their element ids
                 Dim selectedElementIds As ICollection(Of RDB.ElementId) = doc.Application.ActiveUIDocument.Selection.GetElementIds()
                 Dim intNoElements As Integer = selectedElementIds.Count()
-                For i As Integer = 0 To intNoElements
+                For i As Integer = 0 To intNoElements - 1
                     ' Get a single element from the current document
                     Dim curElement As RDB.Element = curDoc.GetElement(selectedElementIds(i))
                     Dim param As RDB.ParameterSet = curElement.Parameters
@@ -150,7 +150,7 @@ Partial Public Class frmCoordination
                 ' Get the set of all elements selected in the GUI by their element ids
                 Dim selectedElementIds As ICollection(Of RDB.ElementId) = doc.Application.ActiveUIDocument.Selection.GetElementIds()
                 Dim intNoElements As Integer = selectedElementIds.Count()
-                For i As Integer = 0 To intNoElements
+                For i As Integer = 0 To intNoElements - 1
                     ' Get a single element from the current document
                     Dim curElement As RDB.Element = curDoc.GetElement(selectedElementIds(i))
                     Dim param As RDB.ParameterSet = curElement.Parameters
@@ -195,7 +195,7 @@ Partial Public Class frmCoordination
                 ' Get the set of all elements selected in the GUI by their element ids
                 Dim selectedElementIds As ICollection(Of RDB.ElementId) = doc.Application.ActiveUIDocument.Selection.GetElementIds()
                 Dim intNoElements As Integer = selectedElementIds.Count()
-                For i As Integer = 0 To intNoElements
+                For i As Integer = 0 To intNoElements - 1
                     ' Get a single element from the current document
                     Dim curElement As RDB.Element = curDoc.GetElement(selectedElementIds(i))
                     Dim param As RDB.ParameterSet = curElement.Parameters
@@ -311,7 +311,7 @@ Partial Public Class frmCoordination
             ' Get the set of all elements selected in the GUI by their element ids
             Dim selectedElementIds As ICollection(Of RDB.ElementId) = doc.Application.ActiveUIDocument.Selection.GetElementIds()
             Dim intNoElements As Integer = selectedElementIds.Count()
-            For i As Integer = 0 To intNoElements
+            For i As Integer = 0 To intNoElements - 1
                 ' Get a single element from the current document
                 Dim curElement As RDB.Element = curDoc.GetElement(selectedElementIds(i))
                 Dim param As RDB.ParameterSet = curElement.Parameters
@@ -346,8 +346,11 @@ Partial Public Class frmCoordination
             ' The lock is taken here and again inside SaveActiveWorkbook; the calls are paired at
             ' each level.
             WorkbookView1.GetLock()
-            SaveActiveWorkbook(WorkbookView1, SaveFileDialog1.FileName)
-            WorkbookView1.ReleaseLock()
+            Try
+                SaveActiveWorkbook(WorkbookView1, SaveFileDialog1.FileName)
+            Finally
+                WorkbookView1.ReleaseLock()
+            End Try
         End If
     End Sub
 
@@ -369,12 +372,15 @@ Partial Public Class frmCoordination
     Private Sub RibbonButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButton4.Click
 
         WorkbookView1.GetLock()
-        OpenFileDialog1.Filter = "Excel|*.xlsx*|Comma Delimited|*.csv|All Files|*.*"
-        Dim rDialogResult As System.Windows.Forms.DialogResult = OpenFileDialog1.ShowDialog
-        If rDialogResult <> System.Windows.Forms.DialogResult.Cancel Then
-            OpenWorkbook(WorkbookView1, OpenFileDialog1.FileName)
-        End If
-        WorkbookView1.ReleaseLock()
+        Try
+            OpenFileDialog1.Filter = "Excel|*.xlsx*|Comma Delimited|*.csv|All Files|*.*"
+            Dim rDialogResult As System.Windows.Forms.DialogResult = OpenFileDialog1.ShowDialog
+            If rDialogResult <> System.Windows.Forms.DialogResult.Cancel Then
+                OpenWorkbook(WorkbookView1, OpenFileDialog1.FileName)
+            End If
+        Finally
+            WorkbookView1.ReleaseLock()
+        End Try
     End Sub
 
     ''' <summary>

@@ -26,6 +26,7 @@ Partial Public Class frmCoordination
 
         'Lock Status Information Document
         WorkbookView1.GetLock()
+        Try
 
         Dim CurrentWB As SpreadsheetGear.IWorkbook
         ' The handler expects "Current Model.xlsx" and the workbook named by CompareDocName to be
@@ -1571,7 +1572,7 @@ Partial Public Class frmCoordination
                                 item2 = item2 & d & ","
                             Next
 
-                            If InfoSheet1.Item(x, 7).Value.ToString() <> CheckSheet1.Item(y, 7).Value.ToString() Then
+                            If item1 <> item2 Then
                                 Extemp.Add("Location")
                             End If
                             Exit For
@@ -1903,8 +1904,10 @@ Partial Public Class frmCoordination
         ' least two sheets. The active sheet is set while the lock is still held, before
         ' ReleaseLock.
         WorkbookView1.ActiveWorksheet = IInfoWB.Worksheets(1)
+        Finally
         'Release lock
         WorkbookView1.ReleaseLock()
+        End Try
 
         ' The panel is enabled only once a status document has been built in this handler.
         RibbonPanel4.Enabled = True

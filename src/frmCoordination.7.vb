@@ -155,12 +155,12 @@ Partial Public Class frmCoordination
                 elementid = -1
                 elementstring = Nothing
                 Try
-                    ' Column 0 holds the model ID and column 7 the compare ID. The toggle button
-                    ' chooses which one is used.
+                    ' Column 0 holds the model ID and column 7 the compare ID, unwrapped from
+                    ' "None(4512)" as in Dynamic Link. The toggle button chooses which one is used.
                     If IDMode = 0 Then
                         elementid = Convert.ToInt32(MySheet(i, 0).Value.ToString())
                     Else
-                        elementid = Convert.ToInt32(MySheet(i, 7).Value.ToString())
+                        elementid = Convert.ToInt32(MySheet(i, 7).Value.ToString().Replace("None(", "").Replace(")", ""))
                     End If
                     If MySheet(i, 4).Value IsNot Nothing Then
                         elementstring = MySheet(i, 4).Value.ToString()
@@ -313,10 +313,13 @@ Partial Public Class frmCoordination
                     MyNewSheet(i, 1).Value = "..."
 
                     'Get Id
-                    Dim GetString As String = MySheet(i, 20).Value.ToString()
-                    Dim GetArray = GetString.Split("|"c)
-                    Dim GetS As String = GetArray(1)
-                    MyNewSheet(i, 7).Value = GetS
+                    Try
+                        Dim GetString As String = MySheet(i, 20).Value.ToString()
+                        Dim GetArray = GetString.Split("|"c)
+                        Dim GetS As String = GetArray(1)
+                        MyNewSheet(i, 7).Value = GetS
+                    Catch ex As Exception
+                    End Try
                 End If
 
             Next

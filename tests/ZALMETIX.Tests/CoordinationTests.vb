@@ -144,7 +144,7 @@ Public Class CoordinationTests
 
     <Fact>
     Public Sub StatusDocumentIsMadeFromTheModelInformationDocument()
-        OpenModel(WithIDs)
+        OpenModel(WithIDs(0))
         SelectElements(100, 101)
         Dim frm = Coordination()
 
@@ -154,7 +154,8 @@ Public Class CoordinationTests
         Assert.Equal("Status Information Document", Cells(frm, "Info")(0, 0).Value)
         Dim walls = Cells(frm, "Walls")
         Assert.Equal({"ID:", "Status:", "Compare ID:"}, {walls(0, 0).Value, walls(0, 4).Value, walls(0, 7).Value})
-        Assert.Equal({"101", "...", "101"}, {walls(2, 0).Value, walls(2, 1).Value, walls(2, 7).Value})
+        Assert.Equal({"100", "...", "100"}, {walls(1, 0).Value, walls(1, 1).Value, walls(1, 7).Value})
+        Assert.Equal({"101", "...", Nothing}, {walls(2, 0).Value, walls(2, 1).Value, walls(2, 7).Value})
         Assert.False(Ribbon(frm, "Status Document").Enabled)
     End Sub
 

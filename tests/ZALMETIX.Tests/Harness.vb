@@ -105,7 +105,9 @@ Public MustInherit Class Harness
         Dim answer = answers.Dequeue
         answer.Item2?.Invoke(dialog)
         Dim button = Controls(dialog).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer.Item1)
-        If button Is Nothing Then dialog.Close() Else button.PerformClick()
+        ' Clicked after this tick, so a dialog that the click opens (a file dialog's overwrite
+        ' question) is answered by the next one.
+        If button Is Nothing Then dialog.Close() Else dialog.BeginInvoke(New MethodInvoker(AddressOf button.PerformClick))
     End Sub
 
     Protected Shared Function Controls(parent As Control) As IEnumerable(Of Control)

@@ -142,6 +142,39 @@ Public Class RuleTests
         Answer("Yes")
         Click(frm, "Apply Status")
         Assert.Equal({Nothing, "Approved"}, {Param(100, "Coordination Status"), Param(101, "Coordination Status")})
+
+        frm = Compared(False, "101 Managed Coordination ID=t|999")
+        Click(frm, "Toggle ID")
+        SelectRows(frm, "Walls", 1, 1)
+        Click(frm, "Pending")
+        Answer("Yes")
+        Click(frm, "Apply Status")
+        Assert.Equal("Pending", Param(101, "Coordination Status"))
+    End Sub
+
+    <Fact>
+    Public Sub FailedCompareSaveAndOpenLeaveTheViewDrawing()
+        Dim drawn = Function(f As Form, row As Integer, column As Integer) View(f).Controls.OfType(Of DataGridView).Single()(column, row).Value
+        Assert.ThrowsAny(Of Exception)(Function() Compared(False, "101 Managed Coordination ID=abc"))
+        Dim frm = Application.OpenForms.Cast(Of Form).Last
+        Dim items = Ribbon(frm, "Current Sheet").DropDownItems
+        items(0).PerformClick()
+        Assert.Equal(Doc.PathName, drawn(frm, 4, 1))
+
+        Dim held = Path.Combine(Path.GetTempPath, "held.xlsx")
+        Using New FileStream(held, FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+            Answer("Save", Sub(d) Controls(d).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = held)
+            Answer("OK")
+            Assert.ThrowsAny(Of Exception)(Sub() Click(frm, "Save"))
+            items(2).PerformClick()
+            Assert.Equal("Status Information Document", drawn(frm, 0, 0))
+        End Using
+
+        Dim bad = Path.Combine(Path.GetTempPath, "bad.xlsx")
+        File.WriteAllText(bad, "not a workbook")
+        Assert.ThrowsAny(Of Exception)(Sub() OpenFile(frm, bad))
+        items(0).PerformClick()
+        Assert.Equal(Doc.PathName, drawn(frm, 4, 1))
     End Sub
 
     <Fact>
