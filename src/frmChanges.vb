@@ -148,7 +148,7 @@ Public Class frmChanges
         Dim myT2 As Transaction = Nothing
         myT2 = New Transaction(doc.Document, "Coordination Tool")
         myT2.Start()
-        Dim targetElementId As ElementId = New ElementId(System.Convert.ToInt32(iiid))
+        Dim targetElementId As ElementId = New ElementId(iiid)
         Dim targetList = New List(Of ElementId)
         targetList.Add(targetElementId)
         Try
@@ -170,7 +170,7 @@ Public Class frmChanges
         myT2 = New Transaction(doc.Document, "Coordination Tool")
         myT2.Start()
         For Each unid In iiid
-            Dim targetElementId As ElementId = New ElementId(System.Convert.ToInt32(unid))
+            Dim targetElementId As ElementId = New ElementId(unid)
             targetList.Add(targetElementId)
         Next
         Try
@@ -239,7 +239,7 @@ Public Class frmChanges
             End Try
 
             Try
-                Dim el As Element = doc.Document.GetElement(New ElementId(CInt(id)))
+                Dim el As Element = doc.Document.GetElement(New ElementId(id))
                 Dim els As ParameterSet = el.Parameters
                 For Each p As Parameter In els
                     ' Only elements that carry the status parameter are written; the ID parameter
@@ -257,7 +257,7 @@ Public Class frmChanges
                             ' The ID parameter holds two parts separated by "|"; the part after
                             ' the first "|" is kept and the part before is replaced. A value with
                             ' no "|" fails on tempID(1) and is left unchanged.
-                            Dim tempID As String() = paramID.AsString.Split(CChar("|"))
+                            Dim tempID As String() = paramID.AsString.Split("|"c)
                             ' Fields are not zero-padded, so a time of 9:05:03.007 gives "9:5:3 -
                             ' (7)".
                             Dim newID As String = DateTime.Now.Year & "/" & DateTime.Now.Month & "/" & DateTime.Now.Day & " - " & DateTime.Now.Hour & ":" & DateTime.Now.Minute & ":" & DateTime.Now.Second & " - (" & DateTime.Now.Millisecond & ")"

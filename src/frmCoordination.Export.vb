@@ -283,7 +283,7 @@ Partial Public Class frmCoordination
 
                             Dim solidObj As Solid = TryCast(geoobj, Solid)
 
-                            If Nothing <> CType(solidObj, GeometryObject) Then
+                            If solidObj IsNot Nothing Then
 
                                 Dim idx As Integer = 0
                                 Dim totals As Double = 0
@@ -439,7 +439,7 @@ Partial Public Class frmCoordination
 
                             Dim solidObj As Solid = TryCast(geoobj, Solid)
 
-                            If Nothing <> CType(solidObj, GeometryObject) Then
+                            If solidObj IsNot Nothing Then
 
                                 Dim idx As Integer = 0
                                 Dim totals As Double = 0
@@ -565,7 +565,7 @@ Partial Public Class frmCoordination
 
                             Dim solidObj As Solid = TryCast(geoobj, Solid)
 
-                            If Nothing <> CType(solidObj, GeometryObject) Then
+                            If solidObj IsNot Nothing Then
 
                                 Dim idx As Integer = 0
                                 Dim totals As Double = 0
@@ -819,7 +819,7 @@ Partial Public Class frmCoordination
 
                                     Dim solidObj As Solid = TryCast(geoobj, Solid)
 
-                                    If Nothing <> CType(solidObj, GeometryObject) Then
+                                    If solidObj IsNot Nothing Then
 
                                         For Each edgeObj As Autodesk.Revit.DB.Edge In solidObj.Edges
 

@@ -61,7 +61,7 @@ Partial Public Class frmCoordination
                         tmp = tmp.Replace(")", "")
                         Dim id26 As Integer
                         id26 = CInt(tmp)
-                        WorkingID = Convert.ToInt32(id26)
+                        WorkingID = id26
                         IDList.Add(WorkingID)
                     Else
 
@@ -73,7 +73,7 @@ Partial Public Class frmCoordination
                         id26 = tempstring(1)
                         Dim id27 As Integer
                         id27 = CInt(id26)
-                        WorkingID = Convert.ToInt32(id27)
+                        WorkingID = id27
 
                         IDList.Add(WorkingID)
                     End If

@@ -171,7 +171,7 @@ Partial Public Class frmCoordination
 
         If IDMode = 0 Then
             ' In this mode the number is used directly as the Revit element ID.
-            id = New ElementId(Convert.ToInt32(iiid))
+            id = New ElementId(iiid)
         Else
             Dim fec As FilteredElementCollector
             If ActiveSheetName = "Walls" Then
@@ -251,7 +251,7 @@ Partial Public Class frmCoordination
             Dim id As ElementId
             id = Nothing
             If IDMode = 0 Then
-                id = New ElementId(Convert.ToInt32(iid))
+                id = New ElementId(iid)
             Else
                 Dim fec As FilteredElementCollector
                 If ActiveSheetName = "Walls" Then

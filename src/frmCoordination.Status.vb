@@ -175,7 +175,7 @@ Partial Public Class frmCoordination
 
                     'Get Element
                     Dim oElem As Element
-                    Dim LookupID As New ElementId(Convert.ToInt32(elementid))
+                    Dim LookupID As New ElementId(elementid)
                     oElem = doc.GetElement(LookupID)
                     Dim pset As ParameterSet = oElem.Parameters
 
@@ -411,7 +411,7 @@ Partial Public Class frmCoordination
                                 GetInt = GetInt.Replace(")", "")
                                 Dim GetIntStripped As Integer = CInt(GetInt)
 
-                                element_id = Convert.ToInt32(GetIntStripped)
+                                element_id = GetIntStripped
                                 ItemList.Add(element_id)
                             Else
                                 ' Other document types still carry the ID as the second
@@ -421,7 +421,7 @@ Partial Public Class frmCoordination
                                 Dim GetS As String = GetArray(1)
 
                                 Dim GetInt As Integer = CInt(GetS)
-                                element_id = Convert.ToInt32(GetInt)
+                                element_id = GetInt
                                 ItemList.Add(element_id)
                             End If
                         End If

@@ -184,13 +184,6 @@ Namespace Autodesk.Revit.DB
     End Class
 
     Public Class GeometryObject
-        Public Shared Operator =(a As GeometryObject, b As GeometryObject) As Boolean
-            Return ReferenceEquals(a, b)
-        End Operator
-
-        Public Shared Operator <>(a As GeometryObject, b As GeometryObject) As Boolean
-            Return Not ReferenceEquals(a, b)
-        End Operator
     End Class
 
     Public Class Face
