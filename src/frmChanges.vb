@@ -105,7 +105,7 @@ Public Class frmChanges
         If RibbonButton4.Checked = True Then
             Dim newrow As Integer
             Dim idlist As List(Of Integer) = New List(Of Integer)
-            Dim i As Integer = 0 + CurrRow
+            Dim i As Integer = CurrRow
             Me.WorkbookView1.GetLock()
             ' Reads column 0 of each selected row; a row whose cell is empty or not a number is
             ' passed over.
@@ -349,7 +349,7 @@ Public Class frmChanges
         If RibbonButton4.Checked = True Then
             Dim newrow As Integer
             Dim idlist As List(Of Integer) = New List(Of Integer)
-            Dim i As Integer = 0 + CurrRow
+            Dim i As Integer = CurrRow
             Me.WorkbookView1.GetLock()
             Do Until newrow = currRange.RowCount
                 Dim wb As IWorkbook = Me.WorkbookView1.ActiveWorkbook

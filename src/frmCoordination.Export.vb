@@ -199,7 +199,6 @@ Partial Public Class frmCoordination
                         Dim Toppnt As String
                         Dim Bottompnt As String
                         Dim Width As Double
-                        Dim wmtrs As Parameter
                         Dim wsrttxt As String
 
                         MName = "Not Found"
@@ -285,7 +284,6 @@ Partial Public Class frmCoordination
 
                             If solidObj IsNot Nothing Then
 
-                                Dim idx As Integer = 0
                                 Dim totals As Double = 0
                                 For Each faceObj As Autodesk.Revit.DB.Face In solidObj.Faces
                                     totals = totals + faceObj.Area
@@ -441,7 +439,6 @@ Partial Public Class frmCoordination
 
                             If solidObj IsNot Nothing Then
 
-                                Dim idx As Integer = 0
                                 Dim totals As Double = 0
                                 For Each faceObj As Autodesk.Revit.DB.Face In solidObj.Faces
                                     totals = totals + faceObj.Area
@@ -490,7 +487,6 @@ Partial Public Class frmCoordination
                         Dim MName As String
                         Dim Toppnt As String
                         Dim Bottompnt As String
-                        Dim Height As Double
                         Dim wmtrs As Parameter
                         Dim wsrttxt As String
                         Dim fdthicknes As String
@@ -567,7 +563,6 @@ Partial Public Class frmCoordination
 
                             If solidObj IsNot Nothing Then
 
-                                Dim idx As Integer = 0
                                 Dim totals As Double = 0
                                 For Each faceObj As Autodesk.Revit.DB.Face In solidObj.Faces
                                     totals = totals + faceObj.Area
@@ -741,7 +736,6 @@ Partial Public Class frmCoordination
 
                                 Dim MName As String
                                 Dim wsrttxt As String
-                                Dim vollnge As String
                                 Dim roterig As String
                                 Dim ondoff As String
                                 Dim bndoff As String
@@ -842,11 +836,9 @@ Partial Public Class frmCoordination
                             Try
                                 Dim MName As String
                                 Dim wsrttxt As String
-                                Dim vollnge As String
                                 Dim roterig As String
                                 Dim ondoff As String
                                 Dim bndoff As String
-                                Dim ptintst As String
 
                                 frcounter += 1
 

@@ -29,7 +29,6 @@ Partial Public Class frmCoordination
                 Dim wb As IWorkbook
                 Dim cs As IRange
                 wb = WorkbookView1.ActiveWorkbook
-                Dim sheetcount = wb.Worksheets.Count
                 cs = wb.ActiveWorksheet.Cells
                 Try
                     Dim SelectionType As String
@@ -59,9 +58,7 @@ Partial Public Class frmCoordination
                         ' Column 7 holds a value like "None(4711)", which becomes 4711.
                         tmp = tmp.Replace("None(", "")
                         tmp = tmp.Replace(")", "")
-                        Dim id26 As Integer
-                        id26 = CInt(tmp)
-                        WorkingID = id26
+                        WorkingID = CInt(tmp)
                         IDList.Add(WorkingID)
                     Else
 
@@ -69,11 +66,7 @@ Partial Public Class frmCoordination
                         ' becomes 312. A value without "|" throws and is caught below.
                         Dim tmp As String = cs.Item(currentRow, 20).Value.ToString 'in dit geval heean wij het over de GUID omdat wij met de Geometry modus zitten
                         Dim tempstring = tmp.Split("|"c)
-                        Dim id26 As String
-                        id26 = tempstring(1)
-                        Dim id27 As Integer
-                        id27 = CInt(id26)
-                        WorkingID = id27
+                        WorkingID = CInt(tempstring(1))
 
                         IDList.Add(WorkingID)
                     End If

@@ -186,7 +186,6 @@ Partial Public Class frmCoordination
                             Try
                                 'Define Parameter
                                 Dim p As Parameter = oElem.LookupParameter(StatusString)
-                                Dim ids As String = oElem.UniqueId
 
                                 'Edit Parameter
                                 SetParameterValue(p, elementstring)
@@ -378,7 +377,6 @@ Partial Public Class frmCoordination
             Dim i As Integer = count + CurrRow
             Do While Not count = currRange.RowCount
 
-                Dim count2 As Integer
                 Dim element_id As Integer
                 Dim myworkbook As IWorkbook
                 Dim myactivesheet As IRange
@@ -386,7 +384,6 @@ Partial Public Class frmCoordination
                 'Get Workbook and Worksheet
                 WorkbookView1.GetLock()
                 myworkbook = WorkbookView1.ActiveWorkbook
-                count2 = myworkbook.Worksheets.Count
                 myactivesheet = myworkbook.ActiveWorksheet.Cells
                 Try
                     'Ignore Not Present In This Model Comparison
@@ -409,9 +406,7 @@ Partial Public Class frmCoordination
                                 Dim GetInt As String = myactivesheet(i, 7).Value.ToString()
                                 GetInt = GetInt.Replace("None(", "")
                                 GetInt = GetInt.Replace(")", "")
-                                Dim GetIntStripped As Integer = CInt(GetInt)
-
-                                element_id = GetIntStripped
+                                element_id = CInt(GetInt)
                                 ItemList.Add(element_id)
                             Else
                                 ' Other document types still carry the ID as the second
@@ -420,8 +415,7 @@ Partial Public Class frmCoordination
                                 Dim GetArray = GetString.Split("|"c)
                                 Dim GetS As String = GetArray(1)
 
-                                Dim GetInt As Integer = CInt(GetS)
-                                element_id = GetInt
+                                element_id = CInt(GetS)
                                 ItemList.Add(element_id)
                             End If
                         End If

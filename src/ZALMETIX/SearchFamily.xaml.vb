@@ -443,7 +443,6 @@ Public Partial Class SearchFamily
                     If (sPath <> sPrev) Then
                         m_lstFilePaths.Add(sPath)
                         sPrev = sPath
-                        Dim sShortPath As String = sPath.Replace("SA Doors", "")
                         m_lstPathIndex.Add(nIndex)
                     End If
                     sline = m_rootPath + sline
@@ -488,7 +487,6 @@ Public Partial Class SearchFamily
                     If (sPath <> sPrev) Then
                         m_lstFilePaths.Add(sPath)
                         sPrev = sPath
-                        Dim sShortPath As String = sPath.Replace("SA Doors", "")
                         m_lstPathIndex.Add(nIndex)
                     End If
                     sline = m_rootPath + sline

@@ -227,12 +227,6 @@ Namespace Autodesk.Revit.DB
         Friend Kind As String
         Friend Fields As New Dictionary(Of String, String)
 
-        Public ReadOnly Property UniqueId As String
-            Get
-                Return Document.PathName & "-" & Id.ToString
-            End Get
-        End Property
-
         Public Function LookupParameter(name As String) As Parameter
             Return Parameters.FirstOrDefault(Function(p) p.Definition.Name = name)
         End Function
