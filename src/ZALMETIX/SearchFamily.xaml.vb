@@ -93,7 +93,7 @@ Public Partial Class SearchFamily
                     sline = m_rootPath + sline
                     m_lstFileNames.Add(sline)
                     m_lstNameShort.Add(Path.GetFileNameWithoutExtension(sline))
-                    Interlocked.Increment(nIndex)
+                    nIndex += 1
                     sline = reader.ReadLine()
                 End While
                 reader.Close()
@@ -128,7 +128,7 @@ Public Partial Class SearchFamily
                 If str.IndexOf(name) <> -1 Then
                     results.Add(i)
                 End If
-                Interlocked.Increment(i)
+                i += 1
             End While
         Else
             Dim lstIndex As List(Of Integer) = GetSelectFileNames()
@@ -218,7 +218,7 @@ Public Partial Class SearchFamily
                 Dim index As Integer = 0
                 While index < numFolders
                     results.Add(index)
-                    Interlocked.Increment(index)
+                    index += 1
                 End While
             Else
                 Dim lstIndex As List(Of Integer) = GetSelectFileNames()
@@ -252,7 +252,7 @@ Public Partial Class SearchFamily
                     End If
                 End If
 
-                Interlocked.Increment(i)
+                i += 1
             End While
         End If
 
@@ -293,13 +293,13 @@ Public Partial Class SearchFamily
                 Dim nStart As Integer = m_lstPathIndex(nSelect)
                 While nStart < m_lstPathIndex(nSelect + 1)
                     lstIdx.Add(nStart)
-                    Interlocked.Increment(nStart)
+                    nStart += 1
                 End While
             Else
                 Dim nStart As Integer = m_lstPathIndex(nSelect)
                 While nStart < m_lstFileNames.Count
                     lstIdx.Add(nStart)
-                    Interlocked.Increment(nStart)
+                    nStart += 1
                 End While
             End If
         Next
@@ -448,7 +448,7 @@ Public Partial Class SearchFamily
                     sline = m_rootPath + sline
                     m_lstFileNames.Add(sline)
                     m_lstNameShort.Add(Path.GetFileNameWithoutExtension(sline))
-                    Interlocked.Increment(nIndex)
+                    nIndex += 1
                     sline = reader.ReadLine()
                 End While
                 reader.Close()
@@ -492,7 +492,7 @@ Public Partial Class SearchFamily
                     sline = m_rootPath + sline
                     m_lstFileNames.Add(sline)
                     m_lstNameShort.Add(Path.GetFileNameWithoutExtension(sline))
-                    Interlocked.Increment(nIndex)
+                    nIndex += 1
                     sline = reader.ReadLine()
                 End While
                 reader.Close()
