@@ -143,12 +143,12 @@ Public Class frmChanges
         End If
     End Sub
 
-    Public Shared Sub SelectGoed(ByVal iiid As Integer)
+    Public Shared Sub SelectGoed(ByVal iid As Integer)
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
         Dim myT2 As Transaction = Nothing
         myT2 = New Transaction(doc.Document, "Coordination Tool")
         myT2.Start()
-        Dim targetElementId As ElementId = New ElementId(iiid)
+        Dim targetElementId As ElementId = New ElementId(iid)
         Dim targetList = New List(Of ElementId)
         targetList.Add(targetElementId)
         Try
@@ -163,14 +163,14 @@ Public Class frmChanges
         myT2.Commit()
     End Sub
 
-    Public Shared Sub SelectGoed(ByVal iiid() As Integer)
+    Public Shared Sub SelectGoed(ByVal iids() As Integer)
         Dim targetList = New List(Of ElementId)
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
         Dim myT2 As Transaction = Nothing
         myT2 = New Transaction(doc.Document, "Coordination Tool")
         myT2.Start()
-        For Each unid In iiid
-            Dim targetElementId As ElementId = New ElementId(unid)
+        For Each iid In iids
+            Dim targetElementId As ElementId = New ElementId(iid)
             targetList.Add(targetElementId)
         Next
         Try

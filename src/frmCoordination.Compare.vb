@@ -48,7 +48,7 @@ Partial Public Class frmCoordination
         IInfoWB.SaveAs(Path.GetTempPath & "\Comparison Document.xlsx", SpreadsheetGear.FileFormat.OpenXMLWorkbook)
         Dim NewCompareButton As New xRibbonButton()
         NewCompareButton.Text = IInfoWB.Name
-        NewCompareButton.xProperty = IInfoWB.Name
+        NewCompareButton.xWorkbookName = IInfoWB.Name
         RibbonButton12.DropDownItems.Add(NewCompareButton)
 
 

@@ -53,12 +53,12 @@ Partial Public Class frmCoordination
         ' ------------------ gequeerd nav, ivm wijzigingslog ---------------------
         Dim newbutton As New xRibbonButton
         newbutton.Text = wb.Name
-        newbutton.xProperty = wb.Name
+        newbutton.xWorkbookName = wb.Name
         RibbonButton12.DropDownItems.Add(newbutton)
-        Dim id As Integer = RibbonButton12.DropDownItems.Count
+        Dim cnt As Integer = RibbonButton12.DropDownItems.Count
         ' Count - 1 is the button just added above, so each run hooks ClickWorkbook to its own
         ' entry only.
-        AddHandler RibbonButton12.DropDownItems(id - 1).Click, AddressOf ClickWorkbook
+        AddHandler RibbonButton12.DropDownItems(cnt - 1).Click, AddressOf ClickWorkbook
         ' ------------------------------------------------------------------------
 
         'Set to first page

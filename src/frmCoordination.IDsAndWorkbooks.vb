@@ -113,13 +113,13 @@ Partial Public Class frmCoordination
                             Dim curId As Int32 = curElement.Id.IntegerValue
                             Dim strId As String = curId.ToString()
                             Try
-                                Dim pIDMax As RDB.Parameter = curElement.LookupParameter(IDString)
+                                Dim pID As RDB.Parameter = curElement.LookupParameter(IDString)
                                 ' Each part is unpadded, so 09:05:07.042 renders as "9:5:7 -
                                 ' (42)"; stamps therefore do not sort correctly as plain text.
                                 Dim datetime As String = System.DateTime.Now.Year & "/" & System.DateTime.Now.Month & "/" & System.DateTime.Now.Day & " - " & System.DateTime.Now.Hour & ":" & System.DateTime.Now.Minute & ":" & System.DateTime.Now.Second & " - (" & System.DateTime.Now.Millisecond & ")"
                                 ' The stored ID is "<timestamp>|<element id>", so two elements
                                 ' stamped in the same millisecond still get distinct IDs.
-                                SetParameterValue(pIDMax, datetime & "|" & strId)
+                                SetParameterValue(pID, datetime & "|" & strId)
                             Catch ex As Exception
                                 ' A failure on one element is reported and the loop carries on
                                 ' with the next element.
@@ -159,9 +159,9 @@ Partial Public Class frmCoordination
                             Dim curId As Int32 = curElement.Id.IntegerValue
                             Dim strId As String = curId.ToString()
                             Try
-                                Dim pIDMax As RDB.Parameter = curElement.LookupParameter(IDString)
+                                Dim pID As RDB.Parameter = curElement.LookupParameter(IDString)
                                 Dim datetime As String = System.DateTime.Now.Year & "/" & System.DateTime.Now.Month & "/" & System.DateTime.Now.Day & " - " & System.DateTime.Now.Hour & ":" & System.DateTime.Now.Minute & ":" & System.DateTime.Now.Second & " - (" & System.DateTime.Now.Millisecond & ")"
-                                SetParameterValue(pIDMax, datetime & "|" & strId)
+                                SetParameterValue(pID, datetime & "|" & strId)
                                 ' The status is written after the ID inside the same Try, so if
                                 ' the status parameter fails the new ID already written is kept.
                                 Dim pStatus As RDB.Parameter = curElement.LookupParameter(StatusString)
@@ -204,9 +204,9 @@ Partial Public Class frmCoordination
                             Dim curId As Int32 = curElement.Id.IntegerValue
                             Dim strId As String = curId.ToString()
                             Try
-                                Dim pIDMax As RDB.Parameter = curElement.LookupParameter(IDString)
+                                Dim pID As RDB.Parameter = curElement.LookupParameter(IDString)
                                 Dim datetime As String = System.DateTime.Now.Year & "/" & System.DateTime.Now.Month & "/" & System.DateTime.Now.Day & " - " & System.DateTime.Now.Hour & ":" & System.DateTime.Now.Minute & ":" & System.DateTime.Now.Second & " - (" & System.DateTime.Now.Millisecond & ")"
-                                SetParameterValue(pIDMax, datetime & "|" & strId)
+                                SetParameterValue(pID, datetime & "|" & strId)
                                 Dim pStatus As RDB.Parameter = curElement.LookupParameter(StatusString)
                                 SetParameterValue(pStatus, "Pending")
 
@@ -384,7 +384,7 @@ Partial Public Class frmCoordination
     End Sub
 
     ''' <summary>
-    ''' Dropdown handler: xProperty holds the workbook name, which is used as the key into
+    ''' Dropdown handler: xWorkbookName holds the workbook name, which is used as the key into
     ''' Workbooks. Cell A1 of the first sheet sets CurrentDocType; an empty A1 makes ToString throw,
     ''' and the lock is still released. CurrentDocName and the caption are not updated here.
     ''' </summary>
@@ -393,7 +393,7 @@ Partial Public Class frmCoordination
         Dim Btn As xRibbonButton = TryCast(sender, xRibbonButton)
         WorkbookView1.GetLock()
         Try
-            WorkbookView1.ActiveWorkbook = WorkbookView1.ActiveWorkbookSet.Workbooks(Btn.xProperty)
+            WorkbookView1.ActiveWorkbook = WorkbookView1.ActiveWorkbookSet.Workbooks(Btn.xWorkbookName)
             Dim myCells As SG.IRange = WorkbookView1.ActiveWorkbook.Worksheets(0).Cells
             CurrentDocType = myCells(0, 0).Value.ToString
         Finally
@@ -431,12 +431,12 @@ Partial Public Class frmCoordination
             ' twice.
             Dim ListItem = New xRibbonButton()
             ListItem.Text = myWorkbook.Name
-            ListItem.xProperty = myWorkbook.Name
+            ListItem.xWorkbookName = myWorkbook.Name
             Me.RibbonButton12.DropDownItems.Add(ListItem)
 
-            Dim ListStatus = RibbonButton12.DropDownItems.Count
+            Dim cnt = RibbonButton12.DropDownItems.Count
             ' Count - 1 is the entry just added.
-            AddHandler RibbonButton12.DropDownItems(ListStatus - 1).Click, AddressOf ClickWorkbook
+            AddHandler RibbonButton12.DropDownItems(cnt - 1).Click, AddressOf ClickWorkbook
 
             ' Closing tools become available once a second workbook exists.
             RibbonButton5.Enabled = True

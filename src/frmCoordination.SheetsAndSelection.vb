@@ -159,7 +159,7 @@ Partial Public Class frmCoordination
     ''' Selects one element and zooms the view to it. The element is found by element ID or by
     ''' coordination value, depending on IDMode.
     ''' </summary>
-    Public Shared Sub SelectGoed(ByVal iiid As Integer)
+    Public Shared Sub SelectGoed(ByVal iid As Integer)
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
 
         Dim t As Transaction = Nothing
@@ -171,7 +171,7 @@ Partial Public Class frmCoordination
 
         If IDMode = 0 Then
             ' In this mode the number is used directly as the Revit element ID.
-            id = New ElementId(iiid)
+            id = New ElementId(iid)
         Else
             Dim fec As FilteredElementCollector
             If ActiveSheetName = "Walls" Then
@@ -210,7 +210,7 @@ Partial Public Class frmCoordination
                 End Try
 
                 If tID IsNot Nothing Then
-                    If CInt(tID) = iiid Then
+                    If CInt(tID) = iid Then
                         id = item.Id
                         ' The first element in the collector whose number matches is used, and any
                         ' later duplicates are ignored.
@@ -240,14 +240,14 @@ Partial Public Class frmCoordination
     ''' Selects several elements at once without zooming to them. Each requested number triggers its
     ''' own full scan of the category.
     ''' </summary>
-    Public Shared Sub SelectGoed(ByVal iiid() As Integer)
+    Public Shared Sub SelectGoed(ByVal iids() As Integer)
         Dim doc As UIDocument = Rvtapp.ActiveUIDocument
 
         Dim t As Transaction = Nothing
         t = New Transaction(doc.Document, "Coordination Tool")
         t.Start()
         Dim ids As List(Of ElementId) = New List(Of ElementId)
-        For Each iid As Integer In iiid
+        For Each iid As Integer In iids
             Dim id As ElementId
             id = Nothing
             If IDMode = 0 Then

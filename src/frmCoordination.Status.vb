@@ -465,14 +465,14 @@ End Class
 ''' </summary>
 Public Class xRibbonButton
     Inherits RibbonButton
-    Private xInput As String
+    Private xWbName As String
     Private xNameofP As String
-    Public Property xProperty() As String
+    Public Property xWorkbookName() As String
         Get
-            Return xInput
+            Return xWbName
         End Get
         Set(ByVal value As String)
-            xInput = value
+            xWbName = value
         End Set
     End Property
     Public Property xNameofPerson() As String

@@ -16,7 +16,7 @@ Public Partial Class SearchFamily
     ''' never doubles it.
     ''' </summary>
     Public Shared Function GetSettingFilePath() As String
-        Dim sSettingFile As String = ButtonIconsFolder
+        Dim sSettingFile As String = AddInFolder
         sSettingFile = sSettingFile.TrimEnd("\"c)
         sSettingFile &= "\ZALMETIX2016_Setting.txt"
         Return sSettingFile
@@ -47,7 +47,7 @@ Public Partial Class SearchFamily
 
     Private m_lstLoadFiles As List(Of String)
     Private Shared AddInPath As String = System.Reflection.Assembly.GetCallingAssembly.Location
-    Private Shared ButtonIconsFolder As String = Path.GetDirectoryName(AddInPath)
+    Private Shared AddInFolder As String = Path.GetDirectoryName(AddInPath)
     ''' <summary>
     ''' Shared, so a size chosen with the icon buttons carries over to later instances of this
     ''' dialog.
