@@ -1,4 +1,4 @@
-' One test for each job of the coordination window, opened as the command opens it.
+' One test for each tool of the coordination window, opened as the command opens it.
 Public Class CoordinationTests
     Inherits Harness
 
